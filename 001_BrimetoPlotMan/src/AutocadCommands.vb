@@ -6,6 +6,7 @@ Imports System.Threading
 Imports Autodesk.AutoCAD.ApplicationServices.Application
 Imports Autodesk.AutoCAD.Runtime
 Imports Acad = Autodesk.AutoCAD.ApplicationServices.Application
+Imports View = Brimeto.AuthAPI.View
 
 Imports Brimeto.Utils
 Imports Brimeto.AuthAPI
@@ -155,6 +156,7 @@ Public Class AutocadCommands
 
 
             Dim dlgResults As New PlotManResultsGUI(pm)
+            dlgResults.Culture = pm.Culture
             CurDialog = dlgResults
             Acad.ShowModalDialog(dlgResults)
             CurDialog = Nothing

@@ -61,7 +61,7 @@ Public Class CTBPapers
             DataGridView1.Rows.Add()
             ' Users cannot add rows, so there is no placeholder row and the last row is the one
             ' just added.
-            Dim row As DataGridViewRow = DataGridView1.Rows.Item(DataGridView1.Rows.GetLastRow(DataGridViewElementStates.None))
+            Dim row As DataGridViewRow = DataGridView1.Rows.Item(DataGridView1.Rows.Count - 1)
             row.Cells.Item("Paper").Value = paperName
             If data.ContainsKey(paperName) Then
                 row.Cells.Item("Plot").Value = True

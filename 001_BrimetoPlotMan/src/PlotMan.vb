@@ -8,6 +8,7 @@ Imports Brimeto.Utils
 Imports Microsoft.Win32
 Imports PdfSharp.Pdf
 Imports PdfSharp.Pdf.IO
+Imports IO = System.IO
 Imports System.IO
 Imports Brimeto.ProcessProgress
 Imports Brimeto.PlotMan.res

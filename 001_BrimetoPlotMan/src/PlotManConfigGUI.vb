@@ -309,7 +309,7 @@ Public Class PlotManConfigGUI
     Private Function addRow() As DataGridViewRow
         amountOfDocuments += 1
         DataGridView1.Rows.Add()
-        Return DataGridView1.Rows.Item(DataGridView1.Rows.GetLastRow(DataGridViewElementStates.None))
+        Return DataGridView1.Rows.Item(DataGridView1.Rows.Count - 1)
     End Function
 
     Private Sub addRowFromFilename(fn As String)

@@ -34,7 +34,7 @@ Public Class PlotManResultsGUI
     Private Function addRow() As DataGridViewRow
         DataGridView1.Rows.Add()
         ' AllowUserToAddRows is off, so the last row is always the one Rows.Add just created.
-        Return DataGridView1.Rows(DataGridView1.Rows.GetLastRow(DataGridViewElementStates.None))
+        Return DataGridView1.Rows(DataGridView1.Rows.Count - 1)
     End Function
 
     Private Sub addRowFromFilename(f As String)
