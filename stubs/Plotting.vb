@@ -307,8 +307,14 @@ Namespace Autodesk.AutoCAD.PlottingServices
             Dim settings As PlotSettings = info.OverrideSettings
             Dim layout As Layout = CType(info.Layout.GetObject(OpenMode.ForRead), Layout)
             Dim area As Extents2d
+            Dim toArea As Matrix3d = Matrix3d.Identity
             If settings.PlotType = PlotType.Window Then
                 area = settings.PlotWindowArea
+                ' The window is given in the coordinates of the layout's current view (PlotManSheet
+                ' turns the view onto a frame block), so the lines are taken into that view.
+                toArea = (Matrix3d.Rotation(-layout.ViewTwist, layout.ViewDirection, layout.ViewTarget) *
+                          Matrix3d.Displacement(layout.ViewTarget - Point3d.Origin) *
+                          Matrix3d.PlaneToWorld(layout.ViewDirection)).Inverse
             Else
                 Dim db As Database = layout.Database
                 db.UpdateExt(True)
@@ -317,7 +323,7 @@ Namespace Autodesk.AutoCAD.PlottingServices
                 area = New Extents2d(lo.X, lo.Y, hi.X, hi.Y)
             End If
             Dim lines As New List(Of Point3d())
-            AddLines(layout.BlockTableRecordId, Matrix3d.Identity, lines)
+            AddLines(layout.BlockTableRecordId, toArea, lines)
 
             FontResolver.Register()
             Dim margin As Double = 20, top As Double = 40
@@ -347,6 +353,7 @@ Namespace Autodesk.AutoCAD.PlottingServices
             Dim block As BlockTableRecord = CType(blockId.GetObject(OpenMode.ForRead), BlockTableRecord)
             For Each id As ObjectId In block
                 Dim obj As DBObject = id.GetObject(OpenMode.ForRead)
+                If Not CType(obj, Entity).Visible Then Continue For
                 If TypeOf obj Is Line Then
                     Dim l As Line = CType(obj, Line)
                     lines.Add({l.StartPoint.TransformBy(m), l.EndPoint.TransformBy(m)})
