@@ -146,8 +146,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return canonicalName
         End Function
 
+        ''' <summary>
+        ''' The device's files are read again, so a PMP rewritten since (the user paper) is what plots.
+        ''' </summary>
         Public Sub SetCanonicalMediaName(settings As PlotSettings, mediaName As String)
-            settings.CanonicalMediaName = mediaName
+            SetPlotConfigurationName(settings, settings.PlotConfigurationName, mediaName)
         End Sub
 
         Public Sub SetPlotRotation(settings As PlotSettings, rotation As PlotRotation)
