@@ -59,7 +59,7 @@ Public Module TestEnv
     End Function
 
     ''' <summary>
-    ''' Runs action while a timer hands each window that opens, once, to answer; a window still open after
+    ''' Runs action while a timer hands each window that comes on top, once, to answer; a window still open after
     ''' a minute is closed so that a broken run ends.
     ''' </summary>
     Public Sub Answering(answer As Action(Of Form), action As Action)
@@ -68,10 +68,9 @@ Public Module TestEnv
         Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick,
                 Sub()
-                    For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not seen.Contains(x)).ToList()
-                        seen.Add(f)
-                        answer(f)
-                    Next
+                    ' Only the window on top is answered, so a window busy with one of its own is left to finish.
+                    Dim top = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible)
+                    If top IsNot Nothing AndAlso seen.Add(top) Then answer(top)
                     If (DateTime.Now - started).TotalSeconds > 60 Then
                         For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
                             f.Close()
