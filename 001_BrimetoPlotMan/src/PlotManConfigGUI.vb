@@ -646,7 +646,7 @@ Public Class PlotManConfigGUI
             Dim rowsShifted As Integer = 0
             Dim actualStartingIndex As Integer = 0
 
-            For Each row As DataGridViewRow In DataGridView1.Rows
+            For Each row As DataGridViewRow In DataGridView1.Rows.Cast(Of DataGridViewRow).ToList()
                 If draggedRows.Contains(row) Then
                     Dim actualRowCount As Integer = DataGridView1.RowCount
                     If DataGridView1.AllowUserToAddRows Then
@@ -673,6 +673,9 @@ Public Class PlotManConfigGUI
                 End If
                 actualStartingIndex += 1
             Next
+            ' Each move removes and inserts its row, and RowsRemoved counted only the removal.
+            amountOfDocuments = DataGridView1.Rows.Count
+            updateFileCountLabel()
         ElseIf e.Data.GetDataPresent(DataFormats.FileDrop) Then
             Dim DraggedFiles() As String = e.Data.GetData("FileDrop", True)
             Dim fns As New List(Of String)
