@@ -21,8 +21,9 @@ Public Class CommandTests
     ''' <summary>
     ''' Runs the PlotMan command; the licence window is acknowledged and every other window handed to answer.
     ''' </summary>
-    Private Shared Sub RunCommand(answer As Action(Of Form))
-        Answering(Sub(f) If TypeOf f Is LicenseCheckWindow Then f.Close() Else answer(f), AddressOf AutocadCommands.PlotManCmd)
+    Private Shared Sub RunCommand(answer As Action(Of Form), Optional command As String = "PlotMan")
+        Answering(Sub(f) If TypeOf f Is LicenseCheckWindow Then f.Close() Else answer(f),
+                  Sub() Host.RunCommand(GetType(AutocadPlugin).Assembly, command))
     End Sub
 
     <Fact>
@@ -68,7 +69,7 @@ Public Class CommandTests
         Dim plotText As String = Nothing
         RunCommand(Sub(f)
                        If TypeOf f Is PlotManConfigGUI Then plotText = CType(f, PlotManConfigGUI).PlotButton.Text : CType(f, PlotManConfigGUI).SystemClose()
-                   End Sub)
+                   End Sub, "MultiPlot")
         Assert.Equal(res.Messages.ResourceManager.GetString("ProcessPlot", CultureInfo.GetCultureInfo("de")), plotText)
     End Sub
 
@@ -81,11 +82,13 @@ Public Class CommandTests
         Dim out = Path.Combine(Root, "out")
         Directory.CreateDirectory(out)
         Dim plotEnabled As Boolean = True
+        Dim title As String = Nothing
         Dim results As String() = Nothing
         RunCommand(Sub(f)
                        If TypeOf f Is PlotManConfigGUI Then
                            Dim dlg = CType(f, PlotManConfigGUI)
                            plotEnabled = dlg.PlotButton.Enabled
+                           title = dlg.Text
                            dlg.BlocksCheckCombo.CheckBoxItems("MARCO").Checked = True
                            dlg.TargetLocationBox.Text = out
                            ' What the Plot button does, begun behind the licence check that keeps it disabled.
@@ -100,6 +103,7 @@ Public Class CommandTests
                        End If
                    End Sub)
         Assert.False(plotEnabled)
+        Assert.Equal(AutocadCommands.Model.AppInfo.WindowTitle, title)
         Assert.Equal({"a.dwg=", "b.dwg=No frame found"}, results)
         Assert.Equal(missing & vbTab & "No frame found" & Environment.NewLine, IO.File.ReadAllText(Path.Combine(out, "PlotMan.log")))
         Assert.Equal(2, Directory.GetFiles(out, "a_*.pdf").Length)

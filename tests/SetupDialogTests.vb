@@ -142,7 +142,10 @@ Public Class SetupDialogTests
     <Fact>
     Public Sub TypedQualityAndLayersAreWrittenForTheNextStart()
         TestEnv.Reset(TwoLayouts)
+        Dim settings As New RegistryHelper("PlotMan")
+        settings.SetProductSetting("PDFPath", Path.Combine(Root, "gone"))
         Dim pm As New PlotMan
+        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Personal), pm.mPlotConfig.targetPath)
         Dim dlg = OpenSetup(pm)
         Assert.Equal("300 dpi", dlg.QualityCombo.Text)
         Assert.False(dlg.WithLayersCheck.Checked)
