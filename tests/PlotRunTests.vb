@@ -140,10 +140,13 @@ Public Class PlotRunTests
         Assert.Equal(Autodesk.AutoCAD.DatabaseServices.PlotRotation.Degrees090, a4.PlotRotation)
         Using key = New Brimeto.Utils.RegistryHelper("PlotMan").GetSettingKey("CustomPapers", True)
             key.SetValue("Tabloid", "Imperial_11'' x 17''")
+            key.SetValue("Big", "Metric_500mm x 700mm")
         End Using
         Dim custom = info("Tabloid")
         Assert.Equal("PlotMan_UserDefined", custom.CanonicalMediaName)
         Assert.Equal({279.4, 431.8}, {custom.PlotPaperSize.X, custom.PlotPaperSize.Y}.Select(Function(v) Math.Round(v, 6)))
+        Dim big = info("Big").PlotPaperSize
+        Assert.Equal({500.0, 700.0}, {big.X, big.Y})
         Assert.ThrowsAny(Of Exception)(Function() info("B5"))
     End Sub
 
