@@ -36,6 +36,15 @@ Public Class SetupDialogTests
         Assert.Equal("2 files to plot", dlg.LabelDocuments.Text)
         Assert.Contains("PLANO", dlg.BlocksCheckCombo.Items.Cast(Of String))
         Assert.Contains("acad.stb", dlg.PlotStylesCombo.Items.Cast(Of String))
+        ' Add: the file dialog, where the user types the name and opens it.
+        Dim added = Dwg("c.dwg", TwoLayouts)
+        Answering(Sub(f)
+                      Dim all = Function(c As Control) c.Controls.Cast(Of Control)
+                      all(f).OfType(Of ComboBox).Single(Function(c) c.Text = "").Text = added
+                      all(f).OfType(Of Button).Single(Function(b) b.Text = "Open").PerformClick()
+                  End Sub, Sub() dlg.AddButton.PerformClick())
+        Assert.Equal("c.dwg|" & Root, Rows(dlg).Last())
+        dlg.DataGridView1.Rows.RemoveAt(2)
 
         ' Drag the second row onto the first.
         dlg.DataGridView1.ClearSelection()
