@@ -313,18 +313,17 @@ Public Class SetupDialogTests
                   End Sub, Sub() dlg.FeedbackToolStripMenuItem.PerformClick())
         Assert.Equal({"Feedback"}, shown)
 
-        Dim answer = "No"
-        Answering(Sub(f)
-                      shown.Add(f.Text)
-                      f.Controls.OfType(Of Button).Single(Function(b) b.Text = answer).PerformClick()
-                  End Sub, Sub() dlg.Close())
+        ' The user closes the window and answers the question.
+        Dim closeAnswering = Sub(answer As String)
+                                 Answering(Sub(f)
+                                               shown.Add(f.Text)
+                                               f.Controls.OfType(Of Button).Single(Function(b) b.Text = answer).PerformClick()
+                                           End Sub, Sub() dlg.Close())
+                             End Sub
+        closeAnswering("No")
         Assert.Equal("Close PlotMan", shown.Last())
         Assert.True(dlg.Visible)
-        answer = "Yes"
-        Answering(Sub(f)
-                      shown.Add(f.Text)
-                      f.Controls.OfType(Of Button).Single(Function(b) b.Text = answer).PerformClick()
-                  End Sub, Sub() dlg.Close())
+        closeAnswering("Yes")
         Assert.False(dlg.Visible)
         Assert.Equal(3, shown.Count)
         dlg = OpenSetup(New PlotMan)
