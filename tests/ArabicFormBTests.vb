@@ -15,6 +15,9 @@ Public Class ArabicFormBTests
         Assert.Equal(S(&HFE91, &HFE92, &HFE90), FormB.Convert(S(&H628, &H628, &H628)))
         ' Dal never joins the following letter, so the beh after it starts a new word form.
         Assert.Equal(S(&HFEA9, &HFE8F), FormB.Convert(S(&H62F, &H628)))
+        ' A letter with no medial form takes its final form when joined from before, whatever follows.
+        Assert.Equal(S(&HFE91, &HFEAA, &HFE8F), FormB.Convert(S(&H628, &H62F, &H628)))
+        Assert.Equal(S(&HFEE3, &HFEAE, &HFEA3, &HFE92, &HFE8E), FormB.Convert(S(&H645, &H631, &H62D, &H628, &H627)))
     End Sub
 
     <Fact>

@@ -196,11 +196,11 @@ namespace ArabicFormB
 
                 // check single forms
                 var forms = ArabicChars.Simple[current_int];
-                // The branches are checked in order: final (joined only from before), medial (both
-                // sides), initial (only after). Any case whose form is missing falls back to
-                // isolated. For example, beh 1576 with joining letters on both sides becomes
-                // 65170. With no neighbours it becomes 65167.
-                if (prev_int != 0 && next_int == 0 && forms[3] != 0)
+                // The branches are checked in order: final (joined from before, with nothing joinable
+                // after or no medial form), medial (both sides), initial (only after). Any other case
+                // falls back to isolated. For example, beh 1576 with joining letters on both sides
+                // becomes 65170, reh 1585 after one becomes 65198. With no neighbours beh is 65167.
+                if (prev_int != 0 && (next_int == 0 || forms[2] == 0) && forms[3] != 0)
                     converted += System.Convert.ToChar(forms[3]);
                 else if (prev_int != 0 && next_int != 0 && forms[2] != 0)
                     converted += System.Convert.ToChar(forms[2]);
