@@ -191,6 +191,14 @@ Public Class SetupDialogTests
         Assert.True(Directory.Exists(Path.Combine(Root, "new")))
         Assert.Equal({"FilePerDocument", "1"}, {cfg.configType.ToString(), cfg.orderMode.ToString()})
         Assert.Equal(Path.Combine(Root, "new", "current.pdf"), pm.getPlotFileInfo("current", "A1", 0, 2)(0))
+        ' Browse opens the folder window on the typed folder, and OK leaves the chosen folder in the box.
+        Dim asked As String = Nothing
+        Answering(Sub(f)
+                      asked = f.Controls.OfType(Of Label).Single().Text
+                      f.Controls.OfType(Of Button).Single(Function(b) b.Text = "OK").PerformClick()
+                  End Sub, Sub() dlg.SelectButton.PerformClick())
+        Assert.Equal("Select the target folder for the PDFs", asked)
+        Assert.Equal(Path.Combine(Root, "new"), dlg.TargetLocationBox.Text)
         dlg.PlotType1.Checked = True
         Assert.True(dlg.feedPlotMan())
         Assert.Equal({Path.Combine(Root, "new", "current_A1_2.pdf"), "current (2/3 -A1)"}, pm.getPlotFileInfo("current", "A1", 1, 3))

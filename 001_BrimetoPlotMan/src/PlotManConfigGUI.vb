@@ -758,7 +758,7 @@ Public Class PlotManConfigGUI
     End Sub
 
     'Set up the open panel
-    Private Sub TargetLocationBox_MouseClick(sender As Object, e As MouseEventArgs) Handles SelectButton.Click
+    Private Sub TargetLocationBox_MouseClick(sender As Object, e As EventArgs) Handles SelectButton.Click
         Dim res = Messages.ResourceManager
         Dim fbd As New FolderBrowserDialog
         fbd.Description = res.GetString("SelectTargetDestinationTitle", mp.Culture)
