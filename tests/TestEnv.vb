@@ -64,13 +64,16 @@ Public Module TestEnv
     ''' </summary>
     Public Sub Answering(answer As Action(Of Form), action As Action)
         Dim seen As New HashSet(Of Form)
+        Dim last As Form = Nothing
         Dim started = DateTime.Now
         Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick,
                 Sub()
-                    ' Only the window on top is answered, so a window busy with one of its own is left to finish.
+                    ' Only the window on top is answered, so a window busy with one of its own is left to finish; and only on
+                    ' its second tick there, since a tick can come while it still loads behind a window of its own.
                     Dim top = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible)
-                    If top IsNot Nothing AndAlso seen.Add(top) Then answer(top)
+                    If top IsNot Nothing AndAlso top Is last AndAlso seen.Add(top) Then answer(top)
+                    last = top
                     If (DateTime.Now - started).TotalSeconds > 60 Then
                         For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
                             f.Close()
