@@ -26,6 +26,8 @@ Public Class ArabicFormBTests
         Assert.Equal(S(&HFE91, &HFEFC), FormB.Convert(S(&H628, &H644, &H627)))
         Assert.Equal(S(&HFEA9, &HFEFB), FormB.Convert(S(&H62F, &H644, &H627)))
         Assert.Equal(S(&HFEF5), FormB.Convert(S(&H644, &H622)))
+        ' A mark between lam and alef stays after the ligature.
+        Assert.Equal(S(&HFEFB, &H64E), FormB.Convert(S(&H644, &H64E, &H627)))
     End Sub
 
     <Fact>

@@ -167,9 +167,9 @@ namespace ArabicFormB
 
                 UInt32[] prev_forms, next_forms;
                 // The previous letter counts as a neighbour only if it is tabled and can join to
-                // the next letter, meaning it has an initial or medial form. Otherwise prev_int is
-                // cleared to 0, which later means "no joining neighbour before".
-                if (!(prev_idx >= 0 && ArabicChars.Simple.TryGetValue(prev_int, out prev_forms)) || (prev_forms[1] == 0 && prev_forms[2] == 0))
+                // the next letter, meaning it has an initial or medial form, or is tatweel.
+                // Otherwise prev_int is cleared to 0, which later means "no joining neighbour before".
+                if (!(prev_idx >= 0 && ArabicChars.Simple.TryGetValue(prev_int, out prev_forms)) || (prev_forms[1] == 0 && prev_forms[2] == 0 && prev_int != 1600))
                     prev_int = 0;
 
                 // The next letter counts only if it can accept a join from before, meaning it has
@@ -190,7 +190,9 @@ namespace ArabicFormB
                     // otherwise its isolated form. Its initial and medial slots are zero and are
                     // never read.
                     converted += System.Convert.ToChar(prev_int != 0 ? next_forms[3] : next_forms[0]);
-                    i += 2;
+                    // Marks between lam and alef follow the ligature, and the alef is consumed.
+                    converted += original.Substring(i + 1, next_idx - i - 1);
+                    i = next_idx + 1;
                     continue;
                 }
 
