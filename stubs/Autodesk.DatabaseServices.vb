@@ -161,7 +161,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
-        Friend Function Open(id As ObjectId, mode As OpenMode) As DBObject
+        ''' <summary>
+        ''' An entity on a locked layer opens for write only when forced.
+        ''' </summary>
+        Friend Function Open(id As ObjectId, mode As OpenMode, Optional forceOpenOnLockedLayer As Boolean = False) As DBObject
+            Dim ent As Entity = TryCast(id.Target, Entity)
+            If mode = OpenMode.ForWrite AndAlso ent IsNot Nothing AndAlso ent.OnLockedLayer AndAlso Not forceOpenOnLockedLayer Then Throw New Autodesk.AutoCAD.Runtime.Exception("eOnLockedLayer")
             If mode = OpenMode.ForWrite Then Track(id.Target)
             Return id.Target
         End Function
@@ -211,6 +216,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
             Return _manager.Open(id, mode)
+        End Function
+
+        Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean, forceOpenOnLockedLayer As Boolean) As DBObject
+            Return _manager.Open(id, mode, forceOpenOnLockedLayer)
         End Function
 
         Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
@@ -482,6 +491,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits DBObject
 
         Friend IsVisible As Boolean = True
+        Friend OnLockedLayer As Boolean
 
         Public ReadOnly Property Visible As Boolean
             Get
@@ -865,6 +875,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                     ent.Db = Me
                     ent.Owner = BlockTable.Records(i)
                     ent.IsVisible = x.@visible <> "false"
+                    ent.OnLockedLayer = root.Elements("layer").Any(Function(l) l.@name = x.@layer AndAlso l.@locked = "true")
                     BlockTable.Records(i).Items.Add(ent)
                 Next
             Next

@@ -108,7 +108,7 @@ Public Class DrawingTests
         TestEnv.Reset()
         Dwg("x.dwg", $"<layout name='Model' model='true'><text at='0 0' height='2'>{Arabic}</text></layout>")
         Dim doc = Host.OpenDrawing(Dwg("a.dwg", $"<layout name='Model' model='true'><text at='0 0' height='2'>{Arabic} 1</text>" &
-            $"<mtext at='0 0' height='2'>{Arabic}</mtext></layout><block name='X' xref='x.dwg'/>"))
+            $"<mtext at='0 0' height='2' layer='L'>{Arabic}</mtext></layout><block name='X' xref='x.dwg'/><layer name='L' locked='true'/>"))
         Dim formB = ChrW(&HFE91) & ChrW(&HFE90)
         ArabicDWG.ConvertToFormB(doc)
         Assert.Equal({formB & " 1", formB, formB}, Texts(doc.Database))

@@ -36,8 +36,8 @@ Public Class ArabicDWG
                     ConvertToFormB(btr.GetXrefDatabase(False), inverted)
                 Else
                     For Each eid As ObjectId In btr
-                        ' Entities are opened for write even when GetTxt yields no text.
-                        Dim txt As GenericText = GenericText.GetTxt(Tx.GetObject(eid, OpenMode.ForWrite))
+                        ' Entities are opened for write even when GetTxt yields no text, also on locked layers.
+                        Dim txt As GenericText = GenericText.GetTxt(Tx.GetObject(eid, OpenMode.ForWrite, False, True))
                         If IsNothing(txt) Then Continue For
 
                         Dim orgText As String = txt.TextString
