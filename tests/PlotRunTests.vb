@@ -103,22 +103,34 @@ Public Class PlotRunTests
             Assert.Equal(pm.documents(0).status, results.DataGridView1.Rows(0).Cells("State").Value)
             Assert.Equal("Status", results.State.HeaderText)
         End Using
+        ' A PDF that cannot be placed ends the run, and the main window and the user's background plot come back.
+        File.Delete(Path.Combine(Out(), "a.pdf"))
+        Directory.CreateDirectory(Path.Combine(Out(), "a.pdf"))
+        Assert.ThrowsAny(Of Exception)(Sub() Plot(pm))
+        Assert.True(Core.Application.MainWindow.Visible)
+        Assert.Equal(2, CInt(Core.Application.GetSystemVariable("BACKGROUNDPLOT")))
     End Sub
 
     <Fact>
     Public Sub CancelStopsTheRunAfterTheCurrentSheet()
         TestEnv.Reset()
         Dim pm = Setup(PlotManConfigType.FilePerSheet, 0, False, {"A3"}, {Dwg("a.dwg", TwoLayouts), Dwg("b.dwg", TwoLayouts)})
+        Dim cancelling = True
         Using gui As New PlotManGUI With {.Culture = En}
             gui.Show()
             pm.gui = gui
-            AddHandler pm.SubprocessProgress, Sub() gui.CancelBtn.PerformClick()
+            AddHandler pm.SubprocessProgress, Sub() If cancelling Then gui.CancelBtn.PerformClick()
             pm.process()
             gui.MayClose = True
         End Using
         Assert.True(pm.WasCancelled())
         Assert.Equal("a_A1_1.pdf=A1", Made())
         Assert.All(pm.documents, Sub(d) Assert.Equal("*Cancelled*", d.status))
+        ' The next run of the same PlotMan plots everything again.
+        cancelling = False
+        Plot(pm)
+        Assert.False(pm.WasCancelled())
+        Assert.Equal("a_A1_1.pdf=A1 a_B1_2.pdf=B1 a_Model_3.pdf=Model b_A1_1.pdf=A1 b_B1_2.pdf=B1 b_Model_3.pdf=Model", Made())
     End Sub
 
     Friend Shared Function LayoutOf(doc As Document, name As String) As Layout

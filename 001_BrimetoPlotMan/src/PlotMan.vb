@@ -349,45 +349,53 @@ Public Class PlotMan
         Dim bkit As Integer = CInt(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("BACKGROUNDPLOT"))
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
 
-        ' Start only when no other plot is in progress; otherwise the user gets an alert and
-        ' nothing is plotted.
-        If PlotFactory.ProcessPlotState = ProcessPlotState.NotPlotting Then
-            ' The main window stays hidden for the whole batch and is shown again afterwards.
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.Visible = False
+        Try
+            ' Start only when no other plot is in progress; otherwise the user gets an alert and
+            ' nothing is plotted.
+            If PlotFactory.ProcessPlotState = ProcessPlotState.NotPlotting Then
+                ' The main window stays hidden for the whole batch and is shown again afterwards.
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.Visible = False
 
-            Using indicator = New ProgressIndicator(Me, gui)
-                gui.ProgressIndicator = indicator
-                Dim CEA As New ProcessStartEventArgs()
-                CEA.ProgressMaxValue = _documents.Count
-                CEA.WindowTitle = "PlotMan Progress"
-                CEA.ProcessMessage = "Inactivo"
-                RaiseEvent ProcessStarted(Me, CEA)
-                _current_document = 0
-                _current_sheet = 0
+                Try
+                    ' A cancel holds for its own batch only.
+                    _cancelled = False
+                    Using indicator = New ProgressIndicator(Me, gui)
+                        gui.ProgressIndicator = indicator
+                        Dim CEA As New ProcessStartEventArgs()
+                        CEA.ProgressMaxValue = _documents.Count
+                        CEA.WindowTitle = "PlotMan Progress"
+                        CEA.ProcessMessage = "Inactivo"
+                        RaiseEvent ProcessStarted(Me, CEA)
+                        _current_document = 0
+                        _current_sheet = 0
 
-                createdPDFs = New Dictionary(Of String, List(Of String))
-                For Each mpdoc In _documents
-                    Try
-                        ' A failure in one document is logged on it and the batch goes on with the
-                        ' next.
-                        process(mpdoc)
-                    Catch ex As Exception
-                        mpdoc.newMsg($"Error in document: {ex.Message}")
-                        Try
-                            mpdoc.releaseDocument()
-                        Catch
-                        End Try
-                    End Try
-                Next
-                placeCreatedPDFs()
-                gui.ProgressIndicator = Nothing
-            End Using
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.Visible = True
-        Else
-            Dim rm = Brimeto.PlotMan.res.Messages.ResourceManager
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.ShowAlertDialog(rm.GetString("CantPlotMaybeBackground", Culture))
-        End If
-        Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bkit)
+                        createdPDFs = New Dictionary(Of String, List(Of String))
+                        For Each mpdoc In _documents
+                            Try
+                                ' A failure in one document is logged on it and the batch goes on with the
+                                ' next.
+                                process(mpdoc)
+                            Catch ex As Exception
+                                mpdoc.newMsg($"Error in document: {ex.Message}")
+                                Try
+                                    mpdoc.releaseDocument()
+                                Catch
+                                End Try
+                            End Try
+                        Next
+                        placeCreatedPDFs()
+                        gui.ProgressIndicator = Nothing
+                    End Using
+                Finally
+                    Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.Visible = True
+                End Try
+            Else
+                Dim rm = Brimeto.PlotMan.res.Messages.ResourceManager
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.ShowAlertDialog(rm.GetString("CantPlotMaybeBackground", Culture))
+            End If
+        Finally
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bkit)
+        End Try
     End Sub
 
     Private Sub placeCreatedPDF(dest As String, origin As String)
