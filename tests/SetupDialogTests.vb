@@ -81,6 +81,10 @@ Public Class SetupDialogTests
         marco.Checked = False
         Assert.True(ze.Checked)
         marco.Checked = True
+        ' A drawing with over a thousand block names adds none, and the list stays as it was.
+        DragDrop(dlg, New DataObject(DataFormats.FileDrop, {Dwg("many.dwg", String.Concat(Enumerable.Range(0, 1001).Select(Function(i) $"<block name='B{i}'/>")))}))
+        Assert.Equal({"*Zoom Extents*", "MARCO"}, dlg.BlocksCheckCombo.Items.Cast(Of String))
+        Assert.Equal("MARCO", dlg.BlocksCheckCombo.Text)
         dlg.TargetLocationBox.Text = Root
         Assert.True(dlg.feedPlotMan())
         Done(dlg)
@@ -124,12 +128,17 @@ Public Class SetupDialogTests
         TestEnv.Reset(TwoLayouts)
         Dim info As New PlotManPaperInfo With {.Culture = CultureInfo.GetCultureInfo("en")}
         info.Show()
-        info.WidthTxtBox.Text = "500"
+        ' A size that is not a whole number is not saved.
+        info.WidthTxtBox.Text = "50x"
         info.HeightTxtBox.Text = "700"
+        info.SaveButton.PerformClick()
+        Assert.Empty(PlotManPaperInfo.ReadSavedPapers())
+        info.WidthTxtBox.Text = "500"
         info.NameTxtBox.Text = "Big"
         info.SaveButton.PerformClick()
         Dim saved = Assert.Single(PlotManPaperInfo.ReadSavedPapers())
         Assert.Equal("Big (Metric_500mm x 700mm)", saved.ToString())
+        Assert.True(info.DeleteButton.Enabled)
         Dim dlg = OpenSetup(New PlotMan)
         Assert.Contains("Big", dlg.PaperCombo.Items.Cast(Of String))
         Done(dlg)
@@ -140,8 +149,6 @@ Public Class SetupDialogTests
         info.HeightTxtBox.Text = "17"
         info.SaveButton.PerformClick()
         Assert.Equal("Big (Imperial_11'' x 17'')", Assert.Single(PlotManPaperInfo.ReadSavedPapers()).ToString())
-        info.CustomPaperList.SelectedIndex = 1
-        info.CustomPaperList.SelectedIndex = 0
         info.DeleteButton.PerformClick()
         Assert.Empty(PlotManPaperInfo.ReadSavedPapers())
         Assert.True(info.WasChanged)

@@ -442,6 +442,8 @@ Public Class PlotManConfigGUI
     ''' earlier run, as recorded in the registry.
     ''' </summary>
     Private Sub addBlockNames(blocks As IEnumerable(Of String))
+        If blocks.Count > 1000 Then Return
+
         Dim current_blocks As New HashSet(Of String)
         Dim current_sel_blocks As New HashSet(Of String)
         For Each checkitem In Me.BlocksCheckCombo.CheckBoxItems
@@ -449,8 +451,6 @@ Public Class PlotManConfigGUI
             If checkitem.Checked Then current_sel_blocks.Add(checkitem.Text)
         Next
         Me.BlocksCheckCombo.Clear()
-
-        If blocks.Count > 1000 Then Return
 
         For Each block In blocks
             If Not String.IsNullOrWhiteSpace(block) Then
@@ -485,11 +485,11 @@ Public Class PlotManConfigGUI
         Dim pms = PlotManSettings.CheckCreate(Me.BlocksCheckCombo.Text, Me.paperData, Me.QualityCombo.Text, Me.UseTransparencyMenuItem.Checked, Me.UseLineWeightMenuItem.Checked, Me.UsePlotStylesMenuItem.Checked, Me.PreprocessArabicMenuItem.Checked)
         pmc.DisableFrames = Me.DisableFramesMenuItem.Checked
         If (pms.Failed = PlotManSettings.FailReason.NoBlockSelected) Then
-            MsgBox(res.GetString("NoBlockSelected", mp.Culture), MsgBoxStyle.Exclamation, MsgBoxStyle.OkOnly)
+            MsgBox(res.GetString("NoBlockSelected", mp.Culture), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly)
             Return False
         End If
 
-        If pms.Failed = PlotManSettings.FailReason.ZoomExtentsAndBlock Then MsgBox(res.GetString("ZoomExtentsAndBlockNotSupported", mp.Culture), MsgBoxStyle.Exclamation, MsgBoxStyle.OkOnly)
+        If pms.Failed = PlotManSettings.FailReason.ZoomExtentsAndBlock Then MsgBox(res.GetString("ZoomExtentsAndBlockNotSupported", mp.Culture), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly)
         ' These failures return without a message here. A zoom-extents-with-block conflict only
         ' warns and goes on.
         If pms.Failed = PlotManSettings.FailReason.InvalidResolution Then Return False

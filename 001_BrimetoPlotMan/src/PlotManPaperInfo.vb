@@ -23,6 +23,7 @@ Friend Class PlotManPaperInfo
             Catch ex As Exception
             End Try
         Next
+        regKey.Close()
 
         Return papers
     End Function
@@ -97,6 +98,8 @@ Friend Class PlotManPaperInfo
     End Sub
 
     Private Sub OKButton_Click(sender As Object, e As EventArgs) Handles SaveButton.Click
+        ' A size box that does not parse (pink) leaves the form invalid, and nothing is saved.
+        If Not _formValid Then Return
         Dim papers As List(Of PaperGeometry) = New List(Of PaperGeometry)
         Dim dictionary As Dictionary(Of String, PaperGeometry) = New Dictionary(Of String, PaperGeometry)
         ' The last item is the new-paper placeholder, so it stops one short of it. The selected
@@ -123,19 +126,22 @@ Friend Class PlotManPaperInfo
 
     Private Sub InitializeCustomPaperList(selectName As String)
         CustomPaperList.Items.Clear()
+        Dim selectIndex As Integer = -1
         For Each paper In ReadSavedPapers()
             CustomPaperList.Items.Add(paper)
             If (Not String.IsNullOrWhiteSpace(selectName) And paper.Name.Equals(selectName)) Then
-                CustomPaperList.SelectedIndex = CustomPaperList.Items.Count - 1
+                selectIndex = CustomPaperList.Items.Count - 1
                 _existentPaper = paper
             End If
         Next
         ' The placeholder must stay the last item. Saving and the selection handler both find it
-        ' by index Count - 1.
+        ' by index Count - 1, so a saved paper is selected only once it is there.
         CustomPaperList.Items.Add(_newPaperText)
         If (String.IsNullOrWhiteSpace(selectName)) Then
             _existentPaper = Nothing
             CustomPaperList.SelectedIndex = CustomPaperList.Items.Count - 1
+        ElseIf selectIndex >= 0 Then
+            CustomPaperList.SelectedIndex = selectIndex
         End If
         LoadPaperToForm(_existentPaper)
     End Sub
@@ -223,6 +229,7 @@ Friend Class PlotManPaperInfo
             regKey.DeleteValue(keyName)
         Catch exc As Exception
         End Try
+        regKey.Close()
         InitializeCustomPaperList()
         WasChanged = True
     End Sub
