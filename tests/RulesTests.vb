@@ -20,6 +20,7 @@ Public Class RulesTests
         Assert.Equal(Reason.InvalidResolution, Check("MARCO", "abc").Failed)
         Assert.Equal(Reason.InvalidResolution, Check("MARCO", Nothing).Failed)
         Assert.Equal(Reason.NoPaperSelected, Check("MARCO", "300 dpi", New Dictionary(Of String, String)).Failed)
+        Assert.Equal(Reason.NoPaperSelected, PlotManSettings.CheckCreate("MARCO", Nothing, "300 dpi", True, False, True, False).Failed)
     End Sub
 
     <Fact>

@@ -412,12 +412,14 @@ Public Class PlotManDocument
         If IsNothing(Doc) Then Return
 
         'Restore the database raster frames visibility.
-        With Doc.Database
-            .DgnFrame = DgnFrame
-            .DwfFrame = DwfFrame
-            .PdfFrame = PdfFrame
-            .XclipFrame = XclipFrame
-        End With
+        Using Doc.LockDocument
+            With Doc.Database
+                .DgnFrame = DgnFrame
+                .DwfFrame = DwfFrame
+                .PdfFrame = PdfFrame
+                .XclipFrame = XclipFrame
+            End With
+        End Using
     End Sub
 
 End Class

@@ -50,8 +50,7 @@ Public Class PlotManSettings
 	End Property
 
 	Public Shared Function CheckCreate(BlockNames As String, PaperData As Dictionary(Of String, String), Quality As String, UseTransparency As Boolean, UseLineWeights As Boolean, UsePlotStyle As Boolean, PreprocessArabic As Boolean) As PlotManSettings
-		' Each failed check returns at once, except the paper check. Failed therefore holds the
-		' first problem found.
+		' Each failed check returns at once. Failed therefore holds the first problem found.
 		Dim rv As New PlotManSettings(FailReason.None)
 		rv.UseTransparency = UseTransparency
 		rv.UseLineWeights = UseLineWeights
@@ -105,6 +104,7 @@ Public Class PlotManSettings
 		'check Paper Data
 		If IsNothing(PaperData) OrElse PaperData.Keys.Count = 0 Then
 			rv.Failed = FailReason.NoPaperSelected
+			Return rv
 		End If
 		rv.PaperData = New Dictionary(Of String, String)(PaperData)
 

@@ -317,7 +317,7 @@ Public Class PlotManSheet
 							' Invisible entities and MText or DBText are left out, so labels
 							' outside the frame do not widen the plot area.
 							If Not IsNothing(ent) AndAlso ent.Visible And Not EntityIsText(ent) Then
-								Dim entExtents As Extents3d
+								Dim entExtents As Extents3d?
 								Try
 									If TypeOf ent Is BlockReference Then
 										' A nested block returns its box already moved into this
@@ -331,8 +331,8 @@ Public Class PlotManSheet
 								End Try
 
 								If Not IsNothing(entExtents) Then
-									tempbox.SetMin(entExtents.MinPoint)
-									tempbox2.SetMax(entExtents.MaxPoint)
+									tempbox.SetMin(entExtents.Value.MinPoint)
+									tempbox2.SetMax(entExtents.Value.MaxPoint)
 								End If
 							End If
 						End Using
