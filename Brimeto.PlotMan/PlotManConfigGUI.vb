@@ -181,7 +181,7 @@ Public Class PlotManConfigGUI
     ''' The zoom extents item is added and checked before any block names, so it is present when
     ''' addBlockNames sorts and rechecks the list.
     ''' </summary>
-    Private Sub PlotManGUI_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub PlotManConfigGUI_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         AddHandler appInfo.PropertyChanged, AddressOf appInfoPropertyChanged
         appInfoPropertyChanged()
 
@@ -758,7 +758,7 @@ Public Class PlotManConfigGUI
     End Sub
 
     'Set up the open panel
-    Private Sub TargetLocationBox_MouseClick(sender As Object, e As EventArgs) Handles SelectButton.Click
+    Private Sub SelectButton_Click(sender As Object, e As EventArgs) Handles SelectButton.Click
         Dim res = Messages.ResourceManager
         Dim fbd As New FolderBrowserDialog
         fbd.Description = res.GetString("SelectTargetDestinationTitle", mp.Culture)
@@ -859,7 +859,7 @@ Public Class PlotManConfigGUI
         End If
     End Sub
 
-    Private Sub Button3_Click_1(sender As Object, e As EventArgs) Handles VariousPapersButton.Click
+    Private Sub VariousPapersButton_Click(sender As Object, e As EventArgs) Handles VariousPapersButton.Click
         Dim config As CTBPapers = New CTBPapers(paperData, paperList, plotStyleList)
         config.StartPosition = FormStartPosition.CenterParent
         Dim result As DialogResult = config.ShowDialog()
@@ -958,14 +958,14 @@ Public Class PlotManConfigGUI
     ''' <summary>
     ''' The menu's right edge is aligned with the configuration panel, just below the menu row.
     ''' </summary>
-    Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles ConfigurationPic.Click,
+    Private Sub ConfigurationPic_Click(sender As Object, e As EventArgs) Handles ConfigurationPic.Click,
         FlowLayoutPanel5.Click, LabelConfiguration.Click
         Dim formLoc = Me.PointToScreen(Point.Empty) 'If the form has moved in screen, we need this
         Dim editLoc As New Point(formLoc.X + Me.MenusFlowLayout.Left + Me.FlowLayoutPanel5.Right - Me.ContextMenuStrip1.Width, formLoc.Y + Me.MenusFlowLayout.Bottom)
         Me.ContextMenuStrip1.Show(editLoc)
     End Sub
 
-    Private Sub PictureBox3_Click(sender As Object, e As EventArgs) Handles HelpPic.Click, LabelHelp.Click, FlowLayoutPanel6.Click
+    Private Sub HelpPic_Click(sender As Object, e As EventArgs) Handles HelpPic.Click, LabelHelp.Click, FlowLayoutPanel6.Click
         Dim formLoc = Me.PointToScreen(Point.Empty) 'If the form has moved in screen, we need this
         Dim helpLoc As New Point(formLoc.X + Me.MenusFlowLayout.Left + Me.FlowLayoutPanel6.Right - Me.ContextMenuStrip2.Width, formLoc.Y + Me.MenusFlowLayout.Bottom)
         Me.ContextMenuStrip2.Show(helpLoc)
@@ -1243,7 +1243,7 @@ Public Class PlotManConfigGUI
     ''' Opens the first plot style file found in the configured plot style folders, using its shell
     ''' file association. If none is found, nothing happens.
     ''' </summary>
-    Private Sub PictureBox2_Click(sender As Object, e As EventArgs) Handles EditCTBPic.Click
+    Private Sub EditCTBPic_Click(sender As Object, e As EventArgs) Handles EditCTBPic.Click
         If PlotStylesCombo.SelectedIndex < 0 Then Return
         Dim ctbeditor As String = Nothing
         Dim selectedPlotStyle As String = PlotStylesCombo.Items(PlotStylesCombo.SelectedIndex)
@@ -1291,7 +1291,7 @@ Public Class PlotManConfigGUI
     Private Sub getDocumentation()
         Dim manualretrieve = UserStatus.Status.OpenUrl("/en/PlotMan/docs/")
     End Sub
-    Private Sub ManualDeUsuarioToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UserHandbookToolStripMenuItem.Click
+    Private Sub UserHandbookToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UserHandbookToolStripMenuItem.Click
         getDocumentation()
     End Sub
 

@@ -172,7 +172,7 @@ Public Class PlotManGUI
 
     'Cancel button's click event handler.  This method cancels ProgressIndicator property if it is not set to nothing.
     Private _cancelled As Boolean = False
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles CancelBtn.Click
+    Private Sub CancelBtn_Click(sender As Object, e As EventArgs) Handles CancelBtn.Click
         ' The flag is set even when there is no ProgressIndicator, so callers that poll
         ' WasCancelled still see the cancel. It is never reset.
         _cancelled = True

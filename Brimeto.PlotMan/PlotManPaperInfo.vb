@@ -97,7 +97,7 @@ Friend Class PlotManPaperInfo
         DataUpdated()
     End Sub
 
-    Private Sub OKButton_Click(sender As Object, e As EventArgs) Handles SaveButton.Click
+    Private Sub SaveButton_Click(sender As Object, e As EventArgs) Handles SaveButton.Click
         ' A size box that does not parse (pink) leaves the form invalid, and nothing is saved.
         If Not _formValid Then Return
         Dim papers As List(Of PaperGeometry) = New List(Of PaperGeometry)
