@@ -46,9 +46,9 @@ Public Class ArabicDWG
                         ' Reversal works on UTF-16 chars, so "abc" becomes "cba".
                         If inverted Then
                             ' Reverse the order of the characters in the string
-                            Dim reversedText As String = formBText
+                            Dim toReverse As String = formBText
                             formBText = String.Empty
-                            For Each c As Char In reversedText.Reverse()
+                            For Each c As Char In toReverse.Reverse()
                                 formBText &= c
                             Next
                         End If

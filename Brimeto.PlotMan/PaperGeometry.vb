@@ -89,8 +89,8 @@ Public Class PaperGeometry
 	End Function
 
 	Public Sub SaveToRegistry()
-		Dim KM = New Brimeto.Utils.RegistryHelper("PlotMan", False)
-		Dim key = KM.GetSettingKey("CustomPapers", True)
+		Dim settings = New Brimeto.Utils.RegistryHelper("PlotMan", False)
+		Dim key = settings.GetSettingKey("CustomPapers", True)
 		SaveToRegistry(key)
 		key.Close()
 	End Sub

@@ -113,15 +113,15 @@ Public Class PlotMan
         _current_document += 1
         _current_sheet = 0
 
-        Dim frp As New ProcessProgressEventArgs()
-        frp.ProgressMessage = mpdoc.GetFileNameWithoutExtension
-        frp.ProgressValue = _current_document
-        RaiseEvent ProcessProgress(Me, frp)
+        Dim progressArgs As New ProcessProgressEventArgs()
+        progressArgs.ProgressMessage = mpdoc.GetFileNameWithoutExtension
+        progressArgs.ProgressValue = _current_document
+        RaiseEvent ProcessProgress(Me, progressArgs)
 
-        Dim rep As New SubprocessStartEventArgs()
+        Dim subprocessArgs As New SubprocessStartEventArgs()
 
-        rep.SubprocessMessage = $"*{rm.GetString("Opening", Culture)}*"
-        RaiseEvent SubprocessStarted(Me, rep)
+        subprocessArgs.SubprocessMessage = $"*{rm.GetString("Opening", Culture)}*"
+        RaiseEvent SubprocessStarted(Me, subprocessArgs)
 
         If WasCancelled() Then
             mpdoc.newMsg(
@@ -148,14 +148,14 @@ Public Class PlotMan
                 ' Both orders are built at once: orderMode 0 takes layouts by name, any other
                 ' value takes them by tab order. SortedDictionary.Add throws on a duplicate key,
                 ' so two layouts with the same TabOrder end this document with an error.
-                Dim sortedGUIDic As New SortedDictionary(Of Integer, PlotManSheet)
+                Dim sortedTabOrderDict As New SortedDictionary(Of Integer, PlotManSheet)
                 Dim sortedLayoutDict As New SortedDictionary(Of String, PlotManSheet)
                 For Each objEntry As DictionaryEntry In acLayoutDict
                     Dim acLayout As Layout = CType(tr.GetObject(CType(objEntry.Value, ObjectId), OpenMode.ForRead), Layout)
                     ' Erased or disposed layouts are not plotted.
                     If Not acLayout.IsErased AndAlso Not acLayout.IsDisposed Then
                         Dim s As New PlotManSheet(acLayout, mpdoc)
-                        sortedGUIDic.Add(acLayout.TabOrder, s)
+                        sortedTabOrderDict.Add(acLayout.TabOrder, s)
                         sortedLayoutDict.Add(acLayout.LayoutName, s)
                     End If
                 Next
@@ -165,7 +165,7 @@ Public Class PlotMan
                         sheets.Add(s)
                     Next
                 Else
-                    For Each s As PlotManSheet In sortedGUIDic.Values
+                    For Each s As PlotManSheet In sortedTabOrderDict.Values
                         sheets.Add(s)
                     Next
                 End If
@@ -188,9 +188,9 @@ Public Class PlotMan
             Dim layoutName = LayoutManager.Current.CurrentLayout
             ' One progress step per sheet and paper: 3 sheets with 2 papers give 6 steps, counted
             ' by _current_sheet in the per-sheet process.
-            rep.ProgressMaxValue = sheets.Count * mPlotConfig.PlotSettings.PaperData.Keys.Count()
-            rep.SubprocessMessage = $"*{rm.GetString("Opened", Culture)}*"
-            RaiseEvent SubprocessStarted(Me, rep)
+            subprocessArgs.ProgressMaxValue = sheets.Count * mPlotConfig.PlotSettings.PaperData.Keys.Count()
+            subprocessArgs.SubprocessMessage = $"*{rm.GetString("Opened", Culture)}*"
+            RaiseEvent SubprocessStarted(Me, subprocessArgs)
 
             If sheets.Count = 0 Then
                 mpdoc.newMsg(
@@ -252,13 +252,13 @@ Public Class PlotMan
         ' Model space is reported as "Model".
         layoutName = If(thisLayout.ModelType, "Model", thisLayout.LayoutName)
 
-        Dim frp As New ProcessProgressEventArgs()
-        frp.ProgressMessage = layoutName
+        Dim progressArgs As New ProcessProgressEventArgs()
+        progressArgs.ProgressMessage = layoutName
         For Each paperName In mPlotConfig.PlotSettings.PaperData.Keys
             _current_sheet += 1
-            frp.ProgressValue = _current_sheet
+            progressArgs.ProgressValue = _current_sheet
 
-            RaiseEvent SubprocessProgress(Me, frp)
+            RaiseEvent SubprocessProgress(Me, progressArgs)
 
 
             Dim visibleFileName As String = plotFileInfo.Last()
@@ -346,7 +346,7 @@ Public Class PlotMan
     Public Sub process()
         ' BACKGROUNDPLOT is forced to 0 so each plot finishes before the engine calls return and
         ' File.Exists can see the output. The user's value is restored at the end.
-        Dim bkit As Integer = CInt(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("BACKGROUNDPLOT"))
+        Dim backgroundPlot As Integer = CInt(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("BACKGROUNDPLOT"))
         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
 
         Try
@@ -361,11 +361,11 @@ Public Class PlotMan
                     _cancelled = False
                     Using indicator = New ProgressIndicator(Me, gui)
                         gui.ProgressIndicator = indicator
-                        Dim CEA As New ProcessStartEventArgs()
-                        CEA.ProgressMaxValue = _documents.Count
-                        CEA.WindowTitle = "PlotMan Progress"
-                        CEA.ProcessMessage = "Inactivo"
-                        RaiseEvent ProcessStarted(Me, CEA)
+                        Dim startArgs As New ProcessStartEventArgs()
+                        startArgs.ProgressMaxValue = _documents.Count
+                        startArgs.WindowTitle = "PlotMan Progress"
+                        startArgs.ProcessMessage = "Inactivo"
+                        RaiseEvent ProcessStarted(Me, startArgs)
                         _current_document = 0
                         _current_sheet = 0
 
@@ -394,7 +394,7 @@ Public Class PlotMan
                 Autodesk.AutoCAD.ApplicationServices.Core.Application.ShowAlertDialog(rm.GetString("CantPlotMaybeBackground", Culture))
             End If
         Finally
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", bkit)
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("BACKGROUNDPLOT", backgroundPlot)
         End Try
     End Sub
 
@@ -631,15 +631,15 @@ Public Class PlotMan
 
         Dim paperFound As Boolean = False
         'Check if we have a user-defined paper, and update the corresponding PC3 accordingly
-        Dim USER_DEFINED_PAPER As String = Nothing
+        Dim userDefinedPaper As String = Nothing
         ' A registry value under CustomPapers for this paper holds a canonical definition. When it
         ' parses, the PMP user paper is updated and the search is for the prefixed "UserDefined"
         ' media. When it does not parse, the name is searched without the prefix. Any other paper
         ' gets PlotManSettings.PaperPrefix.
-        Using mgr As RegistryKey = New RegistryHelper("PlotMan").GetSettingKey("CustomPapers", False)
-            If Not IsNothing(mgr) AndAlso mgr.GetValue(paper, "").Length > 0 Then
-                USER_DEFINED_PAPER = paper
-                Dim definition As String = mgr.GetValue(paper)
+        Using customPapers As RegistryKey = New RegistryHelper("PlotMan").GetSettingKey("CustomPapers", False)
+            If Not IsNothing(customPapers) AndAlso customPapers.GetValue(paper, "").Length > 0 Then
+                userDefinedPaper = paper
+                Dim definition As String = customPapers.GetValue(paper)
                 Try
                     Dim pdef As PaperGeometry = PaperGeometry.FromCanonicalName(definition)
                     mPlotConfig.UpdatePMPUserPaper(pdef)
@@ -652,8 +652,8 @@ Public Class PlotMan
         End Using
 
         ' This branch is taken only when a registry definition existed but could not be parsed.
-        If Not paperFound AndAlso Not USER_DEFINED_PAPER Is Nothing Then
-            paper = USER_DEFINED_PAPER
+        If Not paperFound AndAlso Not userDefinedPaper Is Nothing Then
+            paper = userDefinedPaper
         Else
             paper = PlotManSettings.PaperPrefix + paper
         End If

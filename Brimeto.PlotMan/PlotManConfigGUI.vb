@@ -617,13 +617,13 @@ Public Class PlotManConfigGUI
             If ext = ".CTB" And UsingCTB > 0 Or ext = ".STB" And UsingSTB > 0 Or (UsingCTB = 0 And UsingSTB = 0) Then plotStyleList.Add(s)
         Next
 
-        Dim pd2 = New Dictionary(Of String, String)
+        Dim configPaperData = New Dictionary(Of String, String)
         ' Config keys carry PaperPrefix and are stripped here. This matches the prefix-free names
         ' used in PaperCombo and paperData.
         For Each s In mp.mPlotConfig.PlotSettings.PaperData.Keys
-            pd2.Add(s.Substring(PlotManSettings.PaperPrefix.Length), mp.mPlotConfig.PlotSettings.PaperData(s))
+            configPaperData.Add(s.Substring(PlotManSettings.PaperPrefix.Length), mp.mPlotConfig.PlotSettings.PaperData(s))
         Next
-        ShowPaperData(pd2)
+        ShowPaperData(configPaperData)
     End Sub
 
     Private Function zoomExtentsItemText() As String
@@ -640,8 +640,8 @@ Public Class PlotManConfigGUI
         Dim pt As Point = DataGridView1.PointToClient(New Point(e.X, e.Y))
         dragIndex = DataGridView1.HitTest(pt.X, pt.Y).RowIndex
 
-        Dim dragReg As DataGridViewRow = DirectCast(e.Data.GetData(GetType(DataGridViewRow)), DataGridViewRow)
-        If Not IsNothing(dragReg) Then
+        Dim draggedRow As DataGridViewRow = DirectCast(e.Data.GetData(GetType(DataGridViewRow)), DataGridViewRow)
+        If Not IsNothing(draggedRow) Then
             Dim rowsRemoved As Integer = 0
             Dim rowsShifted As Integer = 0
             Dim actualStartingIndex As Integer = 0
@@ -764,8 +764,8 @@ Public Class PlotManConfigGUI
         fbd.Description = res.GetString("SelectTargetDestinationTitle", mp.Culture)
         fbd.ShowNewFolderButton = True
         If Directory.Exists(TargetLocationBox.Text) Then fbd.SelectedPath = TargetLocationBox.Text
-        Dim FWSBdr As System.Windows.Forms.DialogResult = fbd.ShowDialog
-        If FWSBdr = System.Windows.Forms.DialogResult.OK Then
+        Dim result As System.Windows.Forms.DialogResult = fbd.ShowDialog
+        If result = System.Windows.Forms.DialogResult.OK Then
             ' Set the textbox text to the user's selection 
             TargetLocationBox.Text = fbd.SelectedPath
         End If
@@ -1136,18 +1136,18 @@ Public Class PlotManConfigGUI
             Dim custom As String = Nothing
             While IsNothing(custom)
                 Dim res = Messages.ResourceManager
-                Dim cste As String = InputBox(res.GetString("CustomQualityMsg", mp.Culture), res.GetString("CustomQualityTitle", mp.Culture), "500")
+                Dim answer As String = InputBox(res.GetString("CustomQualityMsg", mp.Culture), res.GetString("CustomQualityTitle", mp.Culture), "500")
                 ' An empty answer, which is also what a cancelled InputBox returns, ends the
                 ' prompt and leaves the first item selected.
-                If cste.Length = 0 Then Exit While
-                If cste.EndsWith(" dpi") Then
-                    cste = cste.Substring(0, cste.Length - 4)
-                ElseIf cste.EndsWith("dpi") Then
-                    cste = cste.Substring(0, cste.Length - 3)
+                If answer.Length = 0 Then Exit While
+                If answer.EndsWith(" dpi") Then
+                    answer = answer.Substring(0, answer.Length - 4)
+                ElseIf answer.EndsWith("dpi") Then
+                    answer = answer.Substring(0, answer.Length - 3)
                 End If
                 Try
-                    Integer.Parse(cste)
-                    custom = cste & " dpi"
+                    Integer.Parse(answer)
+                    custom = answer & " dpi"
                 Catch ex As Exception
                     MsgBox(res.GetString("MustEnterInteger", mp.Culture), MsgBoxStyle.Exclamation, "PlotMan")
                 End Try
@@ -1219,12 +1219,12 @@ Public Class PlotManConfigGUI
                 Me.QualityCombo.Text = strow.Cells(Me.FilePDFQuality.Name).Value
                 Me.BlocksCheckCombo.Text = strow.Cells(Me.FileBlockNames.Name).Value
                 Dim sels() As String = Me.BlocksCheckCombo.Text.Split(New String() {", "}, StringSplitOptions.RemoveEmptyEntries)
-                Dim zenone As Boolean = True
+                Dim noneChecked As Boolean = True
                 For Each citem As PresentationControls.CheckBoxComboBoxItem In Me.BlocksCheckCombo.CheckBoxItems
                     citem.Checked = sels.Contains(citem.Text)
-                    If citem.Checked Then zenone = False
+                    If citem.Checked Then noneChecked = False
                 Next
-                Me.BlocksCheckCombo.CheckBoxItems(0).Checked = zenone
+                Me.BlocksCheckCombo.CheckBoxItems(0).Checked = noneChecked
             End If
         End If
     End Sub

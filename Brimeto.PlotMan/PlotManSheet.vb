@@ -115,12 +115,12 @@ Public Class PlotManSheet
 				' The layout of a block sheet is found through the layout of the BlockTableRecord
 				' that owns the reference.
 				Using tn As Transaction = _mpdoc.getDocument().Database.TransactionManager.StartTransaction()
-					Dim bdt As BlockTableRecord
+					Dim ownerRecord As BlockTableRecord
 
 					Dim ownerId As ObjectId = _block.OwnerId
-					bdt = TryCast(ownerId.GetObject(OpenMode.ForRead), BlockTableRecord)
+					ownerRecord = TryCast(ownerId.GetObject(OpenMode.ForRead), BlockTableRecord)
 
-					ly = TryCast(bdt.LayoutId.GetObject(OpenMode.ForRead), Layout)
+					ly = TryCast(ownerRecord.LayoutId.GetObject(OpenMode.ForRead), Layout)
 				End Using
 
 				Return ly
@@ -146,9 +146,9 @@ Public Class PlotManSheet
 			' Extents and origin are computed once. Later reads return the stored values.
 			limitsCalculated = True
 			If isLayout Then
-				GeneratePlotInfo(_layout)
+				CalculateExtents(_layout)
 			Else
-				GeneratePlotInfo(_block)
+				CalculateExtents(_block)
 			End If
 		End If
 	End Sub
@@ -169,7 +169,7 @@ Public Class PlotManSheet
 		End Try
 	End Function
 
-	Private Sub GeneratePlotInfo(ByVal entity As BlockReference)
+	Private Sub CalculateExtents(ByVal entity As BlockReference)
 		Dim doc As Document = mpdoc.getDocument
 		Dim sheetLayout As Layout = Me.layout
 
@@ -236,7 +236,7 @@ Public Class PlotManSheet
 		_plotOrigin = plotOrigin
 	End Sub
 
-	Private Sub GeneratePlotInfo(ByVal acLayout As Layout)
+	Private Sub CalculateExtents(ByVal acLayout As Layout)
 		Dim doc As Document = mpdoc.getDocument
 		'calculate everything in here
 		mpdoc.MakeLayoutCurrent(acLayout.LayoutName)
@@ -307,7 +307,7 @@ Public Class PlotManSheet
 	Private Function GeometricExtentsNoText(entity As BlockReference) As Extents3d
 		Dim doc As Document = _mpdoc.getDocument
 		Dim database As Database = doc.Database
-		Dim tempbox As SimplePoint3d = New SimplePoint3d, tempbox2 As SimplePoint3d = New SimplePoint3d
+		Dim minCorner As SimplePoint3d = New SimplePoint3d, maxCorner As SimplePoint3d = New SimplePoint3d
 
 		Using tr As Transaction = database.TransactionManager.StartTransaction()
 			Using block As BlockTableRecord = TryCast(tr.GetObject(entity.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
@@ -331,8 +331,8 @@ Public Class PlotManSheet
 								End Try
 
 								If Not IsNothing(entExtents) Then
-									tempbox.SetMin(entExtents.Value.MinPoint)
-									tempbox2.SetMax(entExtents.Value.MaxPoint)
+									minCorner.SetMin(entExtents.Value.MinPoint)
+									maxCorner.SetMax(entExtents.Value.MaxPoint)
 								End If
 							End If
 						End Using
@@ -341,7 +341,7 @@ Public Class PlotManSheet
 			End Using
 		End Using
 		' If nothing qualified, both corners stay at 0,0,0 and the box shrinks to a single point.
-		Dim blkBox As Extents3d = New Extents3d(tempbox.toPoint3d(), tempbox2.toPoint3d())
+		Dim blkBox As Extents3d = New Extents3d(minCorner.toPoint3d(), maxCorner.toPoint3d())
 		' Moves the definition-space box to where the reference sits, as an axis-aligned box.
 		blkBox.TransformBy(entity.BlockTransform)
 
