@@ -83,9 +83,7 @@ Public Class PaperGeometry
 		End If
 
 		'always smaller one first
-		sPrefix = String.Format("{0}_{2}{1}{4}{3}{1}", sPrefix, sUnit, If(Height < Width, Height, Width), If(Height < Width, Width, Height), DimSeparator)
-
-		Return sPrefix
+		Return String.Format("{0}_{2}{1}{4}{3}{1}", sPrefix, sUnit, If(Height < Width, Height, Width), If(Height < Width, Width, Height), DimSeparator)
 	End Function
 
 	Public Sub SaveToRegistry()

@@ -22,8 +22,6 @@ Public Class PlotMan
     Private _gui As IProcessProgressGUI
     Public Property gui() As IProcessProgressGUI
         Get
-            If IsNothing(_gui) Then
-            End If
             Return _gui
         End Get
         Set(ByVal value As IProcessProgressGUI)

@@ -51,26 +51,14 @@ Public Class PlotManConfig
     ''' The setting may list several folders. For example, "a;;b" gives {"a", "b"}.
     ''' </summary>
     Public Function ctbpath() As String()
-        Dim cfgobj, cfgfiles
-        Dim cfgstring As String
-        cfgobj = Autodesk.AutoCAD.ApplicationServices.Application.Preferences
-        cfgfiles = cfgobj.Files
-        cfgstring = cfgfiles.PrinterStyleSheetPath
+        Dim cfgstring As String = Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Files.PrinterStyleSheetPath
         Return cfgstring.Split(New String() {";"}, StringSplitOptions.RemoveEmptyEntries)
     End Function
     Public Function pc3path() As String
-        Dim cfgobj, cfgfiles, cfgstring
-        cfgobj = Autodesk.AutoCAD.ApplicationServices.Application.Preferences
-        cfgfiles = cfgobj.Files
-        cfgstring = cfgfiles.PrinterConfigPath
-        Return cfgstring
+        Return Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Files.PrinterConfigPath
     End Function
     Public Function pmppath() As String
-        Dim cfgobj, cfgfiles, cfgstring
-        cfgobj = Autodesk.AutoCAD.ApplicationServices.Application.Preferences
-        cfgfiles = cfgobj.files
-        cfgstring = cfgfiles.PrinterDescPath
-        Return cfgstring
+        Return Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Files.PrinterDescPath
     End Function
 
     ''' <summary>

@@ -164,8 +164,6 @@ Public Class PlotManConfigGUI
             If UpdateClosing Then
                 Dim res = Messages.ResourceManager
                 MsgBox(String.Format("{0}.", res.GetString("YouMustUpdate", mp.Culture)), MsgBoxStyle.OkOnly, res.GetString("UpdateFound", mp.Culture))
-                Dim cancel As New FormClosingEventArgs(CloseReason.ApplicationExitCall, False)
-
             End If
             Me.Hide()
             Me.Close()
@@ -531,12 +529,12 @@ Public Class PlotManConfigGUI
         ' Nothing is written to settings or to the plot config's document list until the target
         ' folder is confirmed.
         If Not Directory.Exists(pmc.targetPath) Then
-            Dim result = MsgBox(res.GetString("TargetPathdoesnotExist", mp.Culture), MsgBoxStyle.Exclamation, "PlotMan Error")
+            MsgBox(res.GetString("TargetPathdoesnotExist", mp.Culture), MsgBoxStyle.Exclamation, "PlotMan Error")
             Return False
         End If
         appInfo.Settings.SetProductSetting("PDFPath", TargetLocationBox.Text)
 
-        Dim n_bk_added = SaveUsedBlockNames(pms.BlockNames)
+        SaveUsedBlockNames(pms.BlockNames)
 
         pmc.PlotSettingsGeneral = pms
 
@@ -747,7 +745,6 @@ Public Class PlotManConfigGUI
     ''' SystemClose then closes without the confirmation prompt.
     ''' </summary>
     Private Sub PlotButton_Click(sender As Object, e As EventArgs) Handles PlotButton.Click
-        Dim res = Messages.ResourceManager
         If Me.feedPlotMan() Then
             appInfo.LocalExecutions += 1
             appInfo.LocalFilesProcessed += mp.documents.Count
@@ -1289,7 +1286,7 @@ Public Class PlotManConfigGUI
     End Sub
 
     Private Sub getDocumentation()
-        Dim manualretrieve = UserStatus.Status.OpenUrl("/en/PlotMan/docs/")
+        UserStatus.Status.OpenUrl("/en/PlotMan/docs/")
     End Sub
     Private Sub UserHandbookToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UserHandbookToolStripMenuItem.Click
         getDocumentation()

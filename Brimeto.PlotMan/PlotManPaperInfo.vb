@@ -101,7 +101,6 @@ Friend Class PlotManPaperInfo
         ' A size box that does not parse (pink) leaves the form invalid, and nothing is saved.
         If Not _formValid Then Return
         Dim papers As List(Of PaperGeometry) = New List(Of PaperGeometry)
-        Dim dictionary As Dictionary(Of String, PaperGeometry) = New Dictionary(Of String, PaperGeometry)
         ' The last item is the new-paper placeholder, so it stops one short of it. The selected
         ' paper is skipped because _currentPaper replaces it. When the placeholder is selected,
         ' nothing is skipped and the edit is added as a new paper.

@@ -74,8 +74,7 @@ Public Class PlotManSheet
 
 
 		Public Function toPoint3d() As Point3d
-			Dim rv As New Point3d(X, Y, Z)
-			Return rv
+			Return New Point3d(X, Y, Z)
 		End Function
 	End Class
 
@@ -177,7 +176,6 @@ Public Class PlotManSheet
 		mpdoc.MakeLayoutCurrent(sheetLayout.LayoutName)
 
 		Dim box As Extents3d
-		Dim bbox As Extents2d
 		Dim plotOrigin As Point2d
 
 		If sheetLayout.ModelType Then
@@ -218,9 +216,6 @@ Public Class PlotManSheet
 					view.ViewTwist = -entity.Rotation
 					view.Target = ip
 					doc.Editor.SetCurrentView(view)
-					Dim m As Matrix3d = Matrix3d.PlaneToWorld(view.ViewDirection)
-					m = Matrix3d.Displacement(view.Target - Point3d.Origin) * m
-					m = Matrix3d.Rotation(-view.ViewTwist, view.ViewDirection, view.Target) * m
 				End Using
 				trs.Commit()
 			End Using
@@ -231,8 +226,7 @@ Public Class PlotManSheet
 			plotOrigin = New Point2d(entity.Position.X, entity.Position.Y)
 		End If
 
-		bbox = New Extents2d(box.MinPoint.X, box.MinPoint.Y, box.MaxPoint.X, box.MaxPoint.Y)
-		_box2d = bbox
+		_box2d = New Extents2d(box.MinPoint.X, box.MinPoint.Y, box.MaxPoint.X, box.MaxPoint.Y)
 		_plotOrigin = plotOrigin
 	End Sub
 
@@ -284,8 +278,7 @@ Public Class PlotManSheet
 			extentsMax = olMax
 		End Using
 
-		Dim layoutBox = New Extents2d(extentsMin.X, extentsMin.Y, extentsMax.X, extentsMax.Y)
-		_box2d = layoutBox
+		_box2d = New Extents2d(extentsMin.X, extentsMin.Y, extentsMax.X, extentsMax.Y)
 		_plotOrigin = origin
 	End Sub
 
