@@ -625,7 +625,7 @@ Public Class PlotManConfigGUI
     End Sub
 
     Private Function zoomExtentsItemText() As String
-        Return "*Zoom Extents*"
+        Return PlotManSettings.ZoomExtentsText
     End Function
 
     Private draggedRows As DataGridViewSelectedRowCollection
