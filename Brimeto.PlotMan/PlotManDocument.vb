@@ -133,7 +133,7 @@ Public Class PlotManDocument
         Return Res
     End Function
 
-    Private EnvironmentOverriden As Object = False
+    Private EnvironmentOverriden As Boolean = False
     Private DgnFrame As Integer = 0
     Private DwfFrame As Integer = 0
     Private PdfFrame As Integer = 0

@@ -85,13 +85,9 @@ Public Class PlotManSettings
 		'check Quality
 		Dim dpi As Integer = -1
 		Try
-			If Not IsNothing(Quality) Then
-				' "300 dpi" gives 300. A Nothing Quality throws in Replace and ends as
-				' InvalidResolution, as do values below 100.
-				dpi = Integer.Parse(Quality.Replace(" dpi", ""))
-			Else
-				dpi = Integer.Parse(Quality.Replace(" dpi", ""))
-			End If
+			' "300 dpi" gives 300. A Nothing Quality throws in Replace and ends as
+			' InvalidResolution, as do values below 100.
+			dpi = Integer.Parse(Quality.Replace(" dpi", ""))
 
 			'check valid range - rv.Failed is already = None by default to accept it.
 			If dpi < 100 Then Throw New Exception("Invalid resolution")
