@@ -1,7 +1,7 @@
 Imports FormB = ArabicFormB.ArabicFormB
 
 ''' <summary>
-''' Job 15, the C# library: contextual forms, lam-alef ligatures, diacritics and text it leaves alone.
+''' The C# library: contextual forms, lam-alef ligatures, diacritics and text it leaves alone.
 ''' </summary>
 Public Class ArabicFormBTests
     Private Shared Function S(ParamArray codes() As Integer) As String

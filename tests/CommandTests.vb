@@ -6,8 +6,8 @@ Imports Brimeto.Ribbon
 Imports Brimeto.Utils
 
 ''' <summary>
-''' Jobs 1, 2, 13, 14 and 16 from where the user starts them: the host loads the plug-in, the command or the
-''' ribbon button opens the windows, the test answers them.
+''' Loading, the command, the plot run, its results and the error report from where the user starts them: the
+''' host loads the plug-in, the command or the ribbon button opens the windows, the test answers them.
 ''' </summary>
 Public Class CommandTests
     Private Shared ReadOnly StartupFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData),

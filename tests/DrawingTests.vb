@@ -4,8 +4,7 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Brimeto.PlotMan
 
 ''' <summary>
-''' What the plug-in reads from drawings: block names, Arabic, plot styles, frame blocks and sheet areas (jobs 3,
-''' 4, 13, 15).
+''' What the plug-in reads from drawings: block names, Arabic, plot styles, frame blocks and sheet areas.
 ''' </summary>
 Public Class DrawingTests
     Private Const Arabic As String = "بب"

@@ -6,7 +6,7 @@ Imports Brimeto.PlotMan
 Imports PdfSharp.Pdf.IO
 
 ''' <summary>
-''' The plot run behind the licence check (jobs 5 to 8, 13, 14): PlotMan set up as feedPlotMan does, then process().
+''' The plot run behind the licence check: PlotMan set up as feedPlotMan does, then process().
 ''' </summary>
 Public Class PlotRunTests
     Private Shared ReadOnly En As CultureInfo = CultureInfo.GetCultureInfo("en")
@@ -96,7 +96,7 @@ Public Class PlotRunTests
         Assert.Contains("*Could not open the drawing*", pm.documents(0).status)
         Assert.Equal("", pm.documents(1).status)
         Assert.Equal("a.pdf=A1,B1,Model", Made())
-        ' Job 14: the results window lists every drawing with its status.
+        ' The results window lists every drawing with its status.
         Using results As New PlotManResultsGUI(pm) With {.Culture = En}
             results.Show()
             Assert.Equal({"missing.dwg", "a.dwg"}, results.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Filename").Value)))

@@ -6,7 +6,7 @@ Imports Brimeto.PlotMan
 Imports Brimeto.Utils
 
 ''' <summary>
-''' The setup dialog's choices (jobs 3 to 12), worked the way a user works them, and what reaches the plot
+''' The setup dialog's choices, worked the way a user works them, and what reaches the plot
 ''' settings through feedPlotMan.
 ''' </summary>
 Public Class SetupDialogTests
