@@ -247,7 +247,6 @@ Public Class PlotManSheet
 
 			Using CurView As ViewTableRecord = doc.Editor.GetCurrentView()
 				Dim vpPlane As Plane = New Plane(CurView.Target, CurView.ViewDirection)
-				Dim vpUcs As CoordinateSystem3d = CurView.Ucs
 				Dim vpWorld As CoordinateSystem3d = vpPlane.GetCoordinateSystem
 
 				' Maps the world axes onto the current view plane. The world origin goes to the

@@ -465,7 +465,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
 
     ''' <summary>
-    ''' A view as the editor gives it: not in the database. Ucs is always the world.
+    ''' A view as the editor gives it: not in the database.
     ''' </summary>
     Public Class ViewTableRecord
         Inherits DBObject
@@ -473,12 +473,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property ViewDirection As Vector3d
         Public Property ViewTwist As Double
         Public Property Target As Point3d
-
-        Public ReadOnly Property Ucs As CoordinateSystem3d
-            Get
-                Return New CoordinateSystem3d(Point3d.Origin, New Vector3d(1, 0, 0), New Vector3d(0, 1, 0))
-            End Get
-        End Property
 
         Public ReadOnly Property IsWriteEnabled As Boolean
             Get
