@@ -260,18 +260,18 @@ Public Class PlotMan
 
 
             Dim visibleFileName As String = plotFileInfo.Last()
-            Dim targetDirectory As String
+            Dim outputFile As String
             Dim targetFile As String
             Try
                 If mPlotConfig.PlotSettings.PaperData.Keys.Count > 1 Then
                     ' With several papers each paper gets its own output folder, so
                     ' C:\Out\Plan.pdf becomes C:\Out\A3\Plan.pdf for paper "A3". The temp file is
                     ' placed two levels up, back under C:\Out.
-                    targetDirectory = Path.Combine(IO.Path.GetDirectoryName(plotFileInfo.First()), paperName, IO.Path.GetFileName(plotFileInfo.First()))
-                    targetFile = GetTmpFileName(targetDirectory, paperName)
+                    outputFile = Path.Combine(IO.Path.GetDirectoryName(plotFileInfo.First()), paperName, IO.Path.GetFileName(plotFileInfo.First()))
+                    targetFile = GetTmpFileName(outputFile, paperName)
                 Else
-                    targetDirectory = plotFileInfo.First()
-                    targetFile = GetTmpFileName(targetDirectory)
+                    outputFile = plotFileInfo.First()
+                    targetFile = GetTmpFileName(outputFile)
                 End If
 
             Catch ex As Exception
@@ -316,11 +316,11 @@ Public Class PlotMan
                     ' Each key is a final output path. The first entry under it is the visible
                     ' name, later used as the merged PDF title. Every later entry is a temporary
                     ' PDF, so Count 2 means one page file and Count 3 or more must be merged.
-                    If Not createdPDFs.ContainsKey(targetDirectory) Then
-                        createdPDFs.Add(targetDirectory, New List(Of String))
-                        createdPDFs(targetDirectory).Add(visibleFileName)
+                    If Not createdPDFs.ContainsKey(outputFile) Then
+                        createdPDFs.Add(outputFile, New List(Of String))
+                        createdPDFs(outputFile).Add(visibleFileName)
                     End If
-                    createdPDFs(targetDirectory).Add(targetFile)
+                    createdPDFs(outputFile).Add(targetFile)
                 Else
                     Throw New Exception("Couldn't create PDF.")
                 End If
