@@ -492,8 +492,8 @@ Public Class PlotMan
 
     Public Shared Function GetPlotStyles() As List(Of String)
         Dim plotStyles As New List(Of String)()
-        Dim pltStlVal As PlotSettingsValidator = PlotSettingsValidator.Current
-        Dim stylesEnumerator = pltStlVal.GetPlotStyleSheetList().GetEnumerator()
+        Dim pltVal As PlotSettingsValidator = PlotSettingsValidator.Current
+        Dim stylesEnumerator = pltVal.GetPlotStyleSheetList().GetEnumerator()
         While stylesEnumerator.MoveNext()
             Dim style As String = stylesEnumerator.Current
             plotStyles.Add(style)
@@ -503,8 +503,8 @@ Public Class PlotMan
 
     Public Shared Function GetPlotDevices() As List(Of String)
         Dim plotDevices As New List(Of String)()
-        Dim pltStlVal As PlotSettingsValidator = PlotSettingsValidator.Current
-        Dim devicesEnumerator = pltStlVal.GetPlotDeviceList().GetEnumerator()
+        Dim pltVal As PlotSettingsValidator = PlotSettingsValidator.Current
+        Dim devicesEnumerator = pltVal.GetPlotDeviceList().GetEnumerator()
         While devicesEnumerator.MoveNext()
             Dim device As String = devicesEnumerator.Current
             plotDevices.Add(device)
@@ -514,12 +514,12 @@ Public Class PlotMan
 
     Public Function GetPapers() As List(Of String)
         Dim papers As New List(Of String)()
-        Dim pltStlVal As PlotSettingsValidator = PlotSettingsValidator.Current
+        Dim pltVal As PlotSettingsValidator = PlotSettingsValidator.Current
         Dim plotSettings As New PlotSettings(True)
         Dim invalidPC3 As Exception
         Try
-            pltStlVal.SetPlotConfigurationName(plotSettings, mPlotConfig.device, Nothing)
-            pltStlVal.RefreshLists(plotSettings)
+            pltVal.SetPlotConfigurationName(plotSettings, mPlotConfig.device, Nothing)
+            pltVal.RefreshLists(plotSettings)
         Catch err As System.Exception
             invalidPC3 = err
             _mPlotConfig.ensureSupportFiles(True)
@@ -527,20 +527,20 @@ Public Class PlotMan
             ' and the whole setup is retried once with a fresh validator and settings, and a
             ' second failure throws a report that wraps the first exception.
             Try
-                pltStlVal = PlotSettingsValidator.Current
+                pltVal = PlotSettingsValidator.Current
                 plotSettings = New PlotSettings(True)
-                pltStlVal.SetPlotConfigurationName(plotSettings, mPlotConfig.device, Nothing)
-                pltStlVal.RefreshLists(plotSettings)
+                pltVal.SetPlotConfigurationName(plotSettings, mPlotConfig.device, Nothing)
+                pltVal.RefreshLists(plotSettings)
             Catch
                 Throw GatherMoreInfo(invalidPC3)
             End Try
         End Try
 
-        Dim mediaListEnumerator = pltStlVal.GetCanonicalMediaNameList(plotSettings).GetEnumerator()
+        Dim mediaListEnumerator = pltVal.GetCanonicalMediaNameList(plotSettings).GetEnumerator()
         While mediaListEnumerator.MoveNext()
             Dim paper As String = mediaListEnumerator.Current
             ' Localised names are returned for display; GeneratePlotInfo matches either form.
-            papers.Add(pltStlVal.GetLocaleMediaName(plotSettings, paper))
+            papers.Add(pltVal.GetLocaleMediaName(plotSettings, paper))
         End While
         Return papers
     End Function
